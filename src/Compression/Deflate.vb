@@ -1,0 +1,87 @@
+Imports System.IO
+Imports S = System.IO.Compression
+Imports System.IO.Compression
+Namespace Compression
+
+Public Class Deflate
+
+#Region " Declarations "
+
+  'Member(s)
+  Private Stream As S.DeflateStream
+
+#End Region
+
+#Region " Constructors "
+
+  Public Sub New()
+
+  End Sub
+
+#End Region
+
+#Region " Tranformation Methods "
+
+  ''' <summary>
+  ''' Index is a start position and Length an end position, not a count. A Length of 0 overflows in
+  ''' Length - 1.
+  ''' </summary>
+  Public Function TransformBlock(ByVal Buffer As Byte(), _
+                                 ByVal Index As UInteger, _
+                                 ByVal Length As UInteger, _
+                                 ByVal Mode As Mode) As Byte()
+
+
+    ' A Nothing buffer returns Nothing instead of raising an exception.
+    If Buffer Is Nothing Then Return Nothing
+
+    Dim MSI As Stream = New MemoryStream(Buffer)
+    Dim MSO As Stream = New MemoryStream
+
+    If Mode = PackageIO.Compression.Mode.Compress Then
+      ' leaveOpen is True, so closing Stream leaves MSO for this method to close.
+      Stream = New S.DeflateStream(MSO, S.CompressionMode.Compress, True)
+    Else
+      Stream = New S.DeflateStream(MSO, S.CompressionMode.Decompress, True)
+    End If
+
+    For I As UInteger = Index To Length - 1
+      MSO.WriteByte(MSI.ReadByte)
+      MSO.Flush()
+    Next
+
+    MSI.Close()
+    MSI.Dispose()
+
+    Buffer = New Byte(MSO.Length - 1) {}
+    MSO.Read(Buffer, 0, Buffer.Length)
+    MSO.Close()
+    Stream.Close()
+    Stream.Dispose()
+
+    Return Buffer
+
+  End Function
+
+  Public Function TransformBlock(ByVal Buffer As Byte(), _
+                                 ByVal Length As UInteger, _
+                                 ByVal Mode As Mode) As Byte()
+    Return Me.TransformBlock(Buffer, 0UI, Length, Mode)
+  End Function
+
+  Public Function TransformBlock(ByVal Buffer As Byte(), _
+                                 ByVal Mode As Mode) As Byte()
+    ' Buffer.Length is read here, before the main overload's Nothing check, so Buffer must not be
+    ' Nothing.
+    Return Me.TransformBlock(Buffer, 0UI, CUInt(Buffer.Length), Mode)
+  End Function
+
+  Public Sub Dispose()
+    GC.SuppressFinalize(Me)
+  End Sub
+
+#End Region
+
+End Class
+
+End Namespace
