@@ -190,10 +190,9 @@ Public Class XOR8
                             Length As UInt32) As Byte
         Dim HashValue As UInt64 = 0
         For i As UInt32 = Index To (Length - 1)
-            HashValue = Pow(HashValue + Buffer(i), 255.0R)
+            HashValue = ((HashValue + Buffer(i)) Xor 255) And 255
         Next
-        ' Convert.ToByte throws OverflowException rather than truncating when the value exceeds
-        ' 255.
+        ' Masking each step keeps the lower 8 bits, so Convert.ToByte cannot overflow.
         Return Convert.ToByte(HashValue)
     End Function
 

@@ -64,7 +64,7 @@ Public Class HMACSHA5
     Public Sub TransformBlock(ByVal Buffer As Byte(), ByVal Index As UInt32, ByVal Length As UInt32)
         ' Index and Length are converted to Integer on the call, so values above Integer.MaxValue
         ' throw OverflowException.
-        HMAC.TransformBlock(Buffer, Index, Length, Hash, 0)
+        HMAC.TransformBlock(Buffer, Index, Length, Nothing, 0)
     End Sub
     ''' <summary>
     '''Transforms a block of data through the HMAC with a given length starting from 0
@@ -83,7 +83,9 @@ Public Class HMACSHA5
     '''Finalizes the transformation of the HMAC and returns a hash block
     ''' </summary>
     Public Function TransformFinalBlock(ByVal Buffer As Byte(), ByVal Index As UInt32, ByVal Length As UInt32) As Byte()
-        Return HMAC.TransformFinalBlock(Buffer, Index, Length)
+        HMAC.TransformFinalBlock(Buffer, Index, Length)
+        Hash = HMAC.Hash
+        Return Hash
     End Function
     ''' <summary>
     '''Finalizes the transformation of the HMAC and returns a hash block
@@ -198,7 +200,7 @@ Public Class HMACRIPEMD160
     '''Transforms a block of data through the HMAC with a given header and length
     ''' </summary>
     Public Sub TransformBlock(ByVal Buffer As Byte(), ByVal Index As UInt32, ByVal Length As UInt32)
-        HMAC.TransformBlock(Buffer, Index, Length, Hash, 0)
+        HMAC.TransformBlock(Buffer, Index, Length, Nothing, 0)
     End Sub
     ''' <summary>
     '''Transforms a block of data through the HMAC with a given length starting from 0
@@ -216,7 +218,9 @@ Public Class HMACRIPEMD160
     '''Finalizes the transformation of the HMAC and returns a hash block
     ''' </summary>
     Public Function TransformFinalBlock(ByVal Buffer As Byte(), ByVal Index As UInt32, ByVal Length As UInt32) As Byte()
-        Return HMAC.TransformFinalBlock(Buffer, Index, Length)
+        HMAC.TransformFinalBlock(Buffer, Index, Length)
+        Hash = HMAC.Hash
+        Return Hash
     End Function
     ''' <summary>
     '''Finalizes the transformation of the HMAC and returns a hash block
@@ -384,15 +388,17 @@ Public Class AES
     ''' <param name="Mode">Mode to be used to encrypt or decrypt data</param>
     ''' <returns>A data buffer that is either encrypted or decrypted used in AES</returns>
     Public Function TransformBlock(ByVal Buffer As Byte(), ByVal Index As UInt32, ByVal Length As UInt32, ByVal Mode As Encryption.Mode) As Byte()
-        ' ReDim makes Block Length - Index bytes long, so Index 0 and Length 32 give Block(31),
-        ' which is 32 bytes. Index equal to Length gives an empty array, and Index above Length
-        ' throws OverflowException from the unsigned subtraction.
+        ' Length is an end position: the transform gets the Length - Index bytes from Index, and
+        ' Block is cut to the bytes it wrote, since a padded decryptor holds back its last block.
+        ' Index above Length throws OverflowException from the unsigned subtraction.
         ReDim Block(Length - Index - 1)
         ' Only Mode.Decrypt selects the decryptor, and every other value encrypts. The input range
         ' must be a whole number of cipher blocks, which is 16 bytes for AES.
+        Dim Count As Integer
         If Mode = Mode.Decrypt Then _
-            Decryptor.TransformBlock(Buffer, Index, Length, Block, 0) _
-            Else Encryptor.TransformBlock(Buffer, Index, Length, Block, 0)
+            Count = Decryptor.TransformBlock(Buffer, Index, Length - Index, Block, 0) _
+            Else Count = Encryptor.TransformBlock(Buffer, Index, Length - Index, Block, 0)
+        ReDim Preserve Block(Count - 1)
         ' A new array is returned on every call, so a later call never overwrites the result of an
         ' earlier one.
         Return Block
@@ -573,13 +579,15 @@ Public Class TripleDES
     ''' <param name="Mode">Mode to be used to encrypt or decrypt data</param>
     ''' <returns>A data buffer that is either encrypted or decrypted used in TripleDES</returns>
     Public Function TransformBlock(ByVal Buffer As Byte(), ByVal Index As UInt32, ByVal Length As UInt32, ByVal Mode As Encryption.Mode) As Byte()
-        ' ReDim makes Block Length - Index bytes long, so Index 0 and Length 24 give 24 bytes.
-        ' Equal Index and Length give an empty array, and a larger Index throws OverflowException.
+        ' The transform gets the Length - Index bytes from Index, and Block is cut to the bytes it
+        ' wrote. A larger Index throws OverflowException.
         ReDim Block(Length - Index - 1)
         ' Input must be a whole number of 8-byte blocks, and any Mode other than Decrypt encrypts.
+        Dim Count As Integer
         If Mode = Mode.Decrypt Then _
-            Decryptor.TransformBlock(Buffer, Index, Length, Block, 0) _
-                Else Encryptor.TransformBlock(Buffer, Index, Length, Block, 0)
+            Count = Decryptor.TransformBlock(Buffer, Index, Length - Index, Block, 0) _
+                Else Count = Encryptor.TransformBlock(Buffer, Index, Length - Index, Block, 0)
+        ReDim Preserve Block(Count - 1)
         Return Block
     End Function
     ''' <summary>
@@ -753,14 +761,16 @@ Public Class RijndaelManaged
     ''' <param name="Mode">Mode to be used to encrypt or decrypt data</param>
     ''' <returns>A data buffer that is either encrypted or decrypted used in Rijndael-Managed</returns>
     Public Function TransformBlock(ByVal Buffer As Byte(), ByVal Index As UInt32, ByVal Length As UInt32, ByVal Mode As Encryption.Mode) As Byte()
-        ' Same sizing as the other ciphers: Length - Index bytes, with an empty array when they
-        ' are equal and OverflowException when Index is larger.
+        ' Same sizing as the other ciphers: Length - Index bytes in, the bytes written out, and
+        ' OverflowException when Index is larger.
         ReDim Block(Length - Index - 1)
         ' Input must be a whole number of blocks of the current block size, and any Mode other
         ' than Decrypt encrypts.
+        Dim Count As Integer
         If Mode = Mode.Decrypt Then _
-            Decryptor.TransformBlock(Buffer, Index, Length, Block, 0) _
-                Else Encryptor.TransformBlock(Buffer, Index, Length, Block, 0)
+            Count = Decryptor.TransformBlock(Buffer, Index, Length - Index, Block, 0) _
+                Else Count = Encryptor.TransformBlock(Buffer, Index, Length - Index, Block, 0)
+        ReDim Preserve Block(Count - 1)
         Return Block
     End Function
     ''' <summary>

@@ -67,7 +67,7 @@ Public Class HMACSHA3
     ''' </summary>
     Public Sub TransformBlock(Buffer As Byte(), Index As UInteger, Length As UInteger)
         'Add in the specified amount of bytes to be hashed.
-        HMAC.TransformBlock(Buffer, Index, Length, Hash, 0)
+        HMAC.TransformBlock(Buffer, Index, Length, Nothing, 0)
     End Sub
 
     Public Sub TransformBlock(Buffer As Byte(), Length As UInteger)
@@ -79,7 +79,9 @@ Public Class HMACSHA3
     End Sub
 
     Public Function TransformFinalBlock(Buffer As Byte(), Index As UInteger, Length As UInteger) As Byte()
-        Return HMAC.TransformFinalBlock(Buffer, Index, Length)
+        HMAC.TransformFinalBlock(Buffer, Index, Length)
+        Hash = HMAC.Hash
+        Return Hash
     End Function
 
     Public Function TransformFinalBlock(Buffer As Byte(), Length As UInteger) As Byte()

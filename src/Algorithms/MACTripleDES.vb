@@ -69,7 +69,7 @@ Public Class MACTripleDES
     ''' </summary>
     Public Sub TransformBlock(Buffer As Byte(), Index As UInteger, Length As UInteger)
         'Add in the specified amount of bytes to be hashed.
-        MAC.TransformBlock(Buffer, Index, Length, Hash, 0)
+        MAC.TransformBlock(Buffer, Index, Length, Nothing, 0)
     End Sub
 
     Public Sub TransformBlock(Buffer As Byte(), Length As UInteger)
@@ -81,7 +81,9 @@ Public Class MACTripleDES
     End Sub
 
     Public Function TransformFinalBlock(Buffer As Byte(), Index As UInteger, Length As UInteger) As Byte()
-        Return MAC.TransformFinalBlock(Buffer, Index, Length)
+        MAC.TransformFinalBlock(Buffer, Index, Length)
+        Hash = MAC.Hash
+        Return Hash
     End Function
 
     Public Function TransformFinalBlock(Buffer As Byte(), Length As UInteger) As Byte()

@@ -20,7 +20,7 @@ Public Class XOR16
         'Compute the hash value of the array of bytes using XOR 16-bits.
         For I As UInteger = Index To Length - 1
             'We want the lower value of 16-bits to show here.
-            HashValue = Math.Pow(HashValue + Buffer(I), UInt16.MaxValue)
+            HashValue = ((HashValue + Buffer(I)) Xor UInt16.MaxValue) And UInt16.MaxValue
         Next
 
         'Return the computed XOR 16-bit value.

@@ -27,7 +27,7 @@ Public Class XOR24
         'Compute the hash value of the array of bytes using XOR 24-bits.
         For I As UInteger = Index To Length - 1
             'We want the lower value of 24-bits to show here.
-            HashValue = Math.Pow(HashValue + Buffer(I), MaxValue)
+            HashValue = ((HashValue + Buffer(I)) Xor MaxValue) And MaxValue
         Next
 
         'Return the computed XOR 24-bit value.

@@ -20,7 +20,7 @@ Public Class XOR32
         'Compute the hash value of the array of bytes using XOR 32-bits.
         For I As UInteger = Index To Length - 1
             'We want the lower value of 32-bits to show here.
-            HashValue = Math.Pow(HashValue + Buffer(I), UInt32.MaxValue)
+            HashValue = ((HashValue + Buffer(I)) Xor UInt32.MaxValue) And UInt32.MaxValue
         Next
 
         'Return the computed XOR 32-bit value.

@@ -20,7 +20,7 @@ Public Class XOR64
         'Compute the hash value of the array of bytes using XOR 64-bits.
         For I As UInteger = Index To Length - 1
             'We want the lower value of 64-bits to show here.
-            HashValue = Math.Pow(HashValue + Buffer(I), UInt64.MaxValue)
+            HashValue = CULng((HashValue + CDec(Buffer(I))) Mod (CDec(UInt64.MaxValue) + 1)) Xor UInt64.MaxValue
         Next
 
         'Return the computed XOR 64-bit value.

@@ -23,8 +23,7 @@ Public Class Deflate
 #Region " Tranformation Methods "
 
   ''' <summary>
-  ''' Index is a start position and Length an end position, not a count. A Length of 0 overflows in
-  ''' Length - 1.
+  ''' Index is a start position and Length an end position, not a count.
   ''' </summary>
   Public Function TransformBlock(ByVal Buffer As Byte(), _
                                  ByVal Index As UInteger, _
@@ -35,29 +34,28 @@ Public Class Deflate
     ' A Nothing buffer returns Nothing instead of raising an exception.
     If Buffer Is Nothing Then Return Nothing
 
-    Dim MSI As Stream = New MemoryStream(Buffer)
+    Dim MSI As Stream = New MemoryStream(Buffer, Index, Length - Index)
     Dim MSO As Stream = New MemoryStream
 
     If Mode = PackageIO.Compression.Mode.Compress Then
       ' leaveOpen is True, so closing Stream leaves MSO for this method to close.
       Stream = New S.DeflateStream(MSO, S.CompressionMode.Compress, True)
+      MSI.CopyTo(Stream)
     Else
-      Stream = New S.DeflateStream(MSO, S.CompressionMode.Decompress, True)
+      Stream = New S.DeflateStream(MSI, S.CompressionMode.Decompress, True)
+      Stream.CopyTo(MSO)
     End If
 
-    For I As UInteger = Index To Length - 1
-      MSO.WriteByte(MSI.ReadByte)
-      MSO.Flush()
-    Next
-
+    ' Closing Stream first writes the last compressed bytes into MSO.
+    Stream.Close()
+    Stream.Dispose()
     MSI.Close()
     MSI.Dispose()
 
     Buffer = New Byte(MSO.Length - 1) {}
+    MSO.Position = 0
     MSO.Read(Buffer, 0, Buffer.Length)
     MSO.Close()
-    Stream.Close()
-    Stream.Dispose()
 
     Return Buffer
 

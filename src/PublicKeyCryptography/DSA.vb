@@ -19,18 +19,16 @@ Public Class DSA
 
 #Region " Constructor(s) "
 
-  Public Sub New(Optional ByVal Algorithm As String = "sha-1")
+  Public Sub New(Optional ByVal Algorithm As String = "SHA1")
     Me.Provider = New DSACryptoServiceProvider()
-    ' An empty DSAParameters structure is imported in place of the provider's generated key. The
-    ' real key comes from the other constructors or properties.
-    Me.Provider.ImportParameters(New DSAParameters)
+    ' The provider's own generated key signs until a key is set through Parameters or CspBlob.
     Me.Formatter = New DSASignatureFormatter(CType(Me.Provider, AsymmetricAlgorithm))
     Me.Formatter.SetHashAlgorithm(Algorithm)
     Me.Deformatter = New DSASignatureDeformatter(CType(Me.Provider, AsymmetricAlgorithm))
     Me.Deformatter.SetHashAlgorithm(Algorithm)
   End Sub
 
-  Public Sub New(ByVal Parameters As DSAParameters, Optional ByVal Algorithm As String = "sha-1")
+  Public Sub New(ByVal Parameters As DSAParameters, Optional ByVal Algorithm As String = "SHA1")
     Me.Provider = New DSACryptoServiceProvider()
     Me.Provider.ImportParameters(Parameters)
     Me.Formatter = New DSASignatureFormatter(CType(Me.Provider, AsymmetricAlgorithm))
@@ -39,7 +37,7 @@ Public Class DSA
     Me.Deformatter.SetHashAlgorithm(Algorithm)
   End Sub
 
-  Public Sub New(ByVal CspBlob As Byte(), Optional ByVal Algorithm As String = "sha-1")
+  Public Sub New(ByVal CspBlob As Byte(), Optional ByVal Algorithm As String = "SHA1")
     Me.Provider = New DSACryptoServiceProvider()
     Me.Provider.ImportCspBlob(CspBlob)
     Me.Formatter = New DSASignatureFormatter(CType(Me.Provider, AsymmetricAlgorithm))
@@ -131,20 +129,20 @@ Public Class DSA
   Public Function SignHash(ByVal Hash As Byte(), _
                            ByVal Index As UInteger, _
                            ByVal Length As UInteger, _
-                           Optional ByVal Algorithm As String = "sha-1") As Byte()
+                           Optional ByVal Algorithm As String = "SHA1") As Byte()
     ' Hash must already be the digest made with Algorithm.
     Return Me.Provider.SignHash(Hash, Algorithm)
   End Function
 
   Public Function VerifyHash(ByVal Hash As Byte(), _
                              ByVal Signature As Byte(), _
-                             Optional ByVal Algorithm As String = "sha-1") As Boolean
+                             Optional ByVal Algorithm As String = "SHA1") As Boolean
     Return Me.Provider.VerifyHash(Hash, Algorithm, Signature)
   End Function
 
   Public Function ValidateSignature(ByVal Hash As Byte(), _
                                     ByVal Signature As Byte(), _
-                                    Optional ByVal Algorithm As String = "sha-1") As Boolean
+                                    Optional ByVal Algorithm As String = "SHA1") As Boolean
     ' This replaces the Deformatter's algorithm for later calls too, so the constructor's choice
     ' lasts only until the first call here.
     Me.Deformatter.SetHashAlgorithm(Algorithm)
@@ -152,7 +150,7 @@ Public Class DSA
   End Function
 
   Public Function GenerateSignature(ByVal Hash As Byte(), _
-                                    Optional ByVal Algorithm As String = "sha-1") As Byte()
+                                    Optional ByVal Algorithm As String = "SHA1") As Byte()
     Me.Formatter.SetHashAlgorithm(Algorithm)
     Return Me.Formatter.CreateSignature(Hash)
   End Function

@@ -19,18 +19,16 @@ Public Class PKCS1
 
 #Region " Constructor(s) "
 
-  Public Sub New(Optional ByVal Algorithm As String = "sha-1")
+  Public Sub New(Optional ByVal Algorithm As String = "SHA1")
     Me.Provider = New RSACryptoServiceProvider()
-    ' An empty RSAParameters structure is imported in place of the provider's generated key. The
-    ' real key comes from the other constructors or properties.
-    Me.Provider.ImportParameters(New RSAParameters)
+    ' The provider's own generated key signs until a key is set through Parameters or CspBlob.
     Me.Formatter = New RSAPKCS1SignatureFormatter(CType(Me.Provider, AsymmetricAlgorithm))
     Me.Formatter.SetHashAlgorithm(Algorithm)
     Me.Deformatter = New RSAPKCS1SignatureDeformatter(CType(Me.Provider, AsymmetricAlgorithm))
     Me.Deformatter.SetHashAlgorithm(Algorithm)
   End Sub
 
-  Public Sub New(ByVal Parameters As RSAParameters, Optional ByVal Algorithm As String = "sha-1")
+  Public Sub New(ByVal Parameters As RSAParameters, Optional ByVal Algorithm As String = "SHA1")
     Me.Provider = New RSACryptoServiceProvider()
     Me.Provider.ImportParameters(Parameters)
     Me.Formatter = New RSAPKCS1SignatureFormatter(CType(Me.Provider, AsymmetricAlgorithm))
@@ -39,7 +37,7 @@ Public Class PKCS1
     Me.Deformatter.SetHashAlgorithm(Algorithm)
   End Sub
 
-  Public Sub New(ByVal CspBlob As Byte(), Optional ByVal Algorithm As String = "sha-1")
+  Public Sub New(ByVal CspBlob As Byte(), Optional ByVal Algorithm As String = "SHA1")
     Me.Provider = New RSACryptoServiceProvider()
     Me.Provider.ImportCspBlob(CspBlob)
     Me.Formatter = New RSAPKCS1SignatureFormatter(CType(Me.Provider, AsymmetricAlgorithm))
@@ -108,7 +106,7 @@ Public Class PKCS1
   Public Function SignData(ByVal Buffer As Byte(), _
                            ByVal Index As UInteger, _
                            ByVal Length As UInteger, _
-                           Optional ByVal Algorithm As String = "sha-1") As Byte()
+                           Optional ByVal Algorithm As String = "SHA1") As Byte()
     ' CObj selects the provider overload that takes an object, which accepts a hash name string.
     ' Length is a count from Index, and both must fit in Integer.
     Return Me.Provider.SignData(Buffer, CInt(Index), CInt(Length), CObj(Algorithm))
@@ -116,18 +114,18 @@ Public Class PKCS1
 
   Public Function SignData(ByVal Buffer As Byte(), _
                            ByVal Length As UInteger, _
-                           Optional ByVal Algorithm As String = "sha-1") As Byte()
+                           Optional ByVal Algorithm As String = "SHA1") As Byte()
     Return Me.SignData(Buffer, New UInteger, Length, Algorithm)
   End Function
 
   Public Function SignData(ByVal Buffer As Byte(), _
-                           Optional ByVal Algorithm As String = "sha-1") As Byte()
+                           Optional ByVal Algorithm As String = "SHA1") As Byte()
     Return Me.SignData(Buffer, New UInteger, CType(Buffer.Length, UInteger), Algorithm)
   End Function
 
   Public Function VerifyData(ByVal Buffer As Byte(), _
                              ByVal Signature As Byte(), _
-                             Optional ByVal Algorithm As String = "sha-1") As Boolean
+                             Optional ByVal Algorithm As String = "SHA1") As Boolean
     ' Algorithm must match the one used in SignData, or a genuine signature fails to verify.
     Return Me.Provider.VerifyData(Buffer, CObj(Algorithm), Signature)
   End Function
@@ -135,20 +133,20 @@ Public Class PKCS1
   Public Function SignHash(ByVal Hash As Byte(), _
                            ByVal Index As UInteger, _
                            ByVal Length As UInteger, _
-                           Optional ByVal Algorithm As String = "sha-1") As Byte()
+                           Optional ByVal Algorithm As String = "SHA1") As Byte()
     ' Hash must already be the digest made with Algorithm.
-    Return Me.Provider.SignHash(Hash, Algorithm)
+    Return Me.Provider.SignHash(Hash, CryptoConfig.MapNameToOID(Algorithm))
   End Function
 
   Public Function VerifyHash(ByVal Hash As Byte(), _
                              ByVal Signature As Byte(), _
-                             Optional ByVal Algorithm As String = "sha-1") As Boolean
-    Return Me.Provider.VerifyHash(Hash, Algorithm, Signature)
+                             Optional ByVal Algorithm As String = "SHA1") As Boolean
+    Return Me.Provider.VerifyHash(Hash, CryptoConfig.MapNameToOID(Algorithm), Signature)
   End Function
 
   Public Function ValidateSignature(ByVal Hash As Byte(), _
                                     ByVal Signature As Byte(), _
-                                    Optional ByVal Algorithm As String = "sha-1") As Boolean
+                                    Optional ByVal Algorithm As String = "SHA1") As Boolean
     ' This replaces the Deformatter's algorithm for later calls too, so the constructor's choice
     ' lasts only until the first call here.
     Me.Deformatter.SetHashAlgorithm(Algorithm)
@@ -156,7 +154,7 @@ Public Class PKCS1
   End Function
 
   Public Function GenerateSignature(ByVal Hash As Byte(), _
-                                    Optional ByVal Algorithm As String = "sha-1") As Byte()
+                                    Optional ByVal Algorithm As String = "SHA1") As Byte()
     ' Likewise, the Formatter keeps this algorithm for later GenerateSignature calls.
     Me.Formatter.SetHashAlgorithm(Algorithm)
     Return Me.Formatter.CreateSignature(Hash)
