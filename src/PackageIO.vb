@@ -7,7 +7,7 @@ Public Class Dialogs
     Public Shared Function OpenDialog(Optional ByVal Title As String = "", _
                                       Optional ByVal Filter As String = "All Files (*.*)|*.*", _
                                       Optional ByVal InitialDirectory As String = "") As String
-        Dim Dialog As New OpenFileDialog
+        Using Dialog As New OpenFileDialog
         With Dialog
             .Title = Title
             .Filter = Filter
@@ -19,6 +19,7 @@ Public Class Dialogs
                 Return Nothing
             End If
         End With
+        End Using
     End Function
 
     ''' <summary>
@@ -27,7 +28,7 @@ Public Class Dialogs
     Public Shared Function OpenMultiDialog(Optional ByVal Title As String = "", _
                                             Optional ByVal Filter As String = "All Files (*.*)|*.*", _
                                             Optional ByVal InitialDirectory As String = "") As String()
-        Dim Dialog As New OpenFileDialog()
+        Using Dialog As New OpenFileDialog()
         With Dialog
             .Title = Title
             .Filter = Filter
@@ -39,6 +40,7 @@ Public Class Dialogs
                 Return Nothing
             End If
         End With
+        End Using
     End Function
 
     Public Shared Function SaveDialog(Optional ByVal Title As String = "", _
@@ -46,7 +48,7 @@ Public Class Dialogs
                                                   Optional ByVal InitialDirectory As String = "", _
                                                   Optional ByVal ShowOverwritePrompt As Boolean = True, _
                                                   Optional ByVal AutoAddExtention As String = Nothing) As String
-        Dim Dialog As New SaveFileDialog
+        Using Dialog As New SaveFileDialog
         With Dialog
             .Title = Title
             .Filter = Filter
@@ -63,6 +65,7 @@ Public Class Dialogs
                 Return Nothing
             End If
         End With
+        End Using
     End Function
 
     ''' <summary>
@@ -71,7 +74,7 @@ Public Class Dialogs
     Public Shared Function BrowseDialog(Optional ByVal Description As String = "", _
                                         Optional ByVal ShowNewFolderButton As Boolean = True, _
                                         Optional ByVal RootFolder As Environment.SpecialFolder = Environment.SpecialFolder.Desktop) As Object
-        Dim Dialog As New FolderBrowserDialog
+        Using Dialog As New FolderBrowserDialog
         With Dialog
             .Description = Description
             .ShowNewFolderButton = ShowNewFolderButton
@@ -82,6 +85,7 @@ Public Class Dialogs
                 Return Nothing
             End If
         End With
+        End Using
     End Function
 
 End Class
@@ -117,7 +121,7 @@ Public Class Adler32
     Public Sub TransformBlock(ByVal Buffer() As Byte, _
                               Index As UInt32, _
                               Length As UInt32)
-        For i As UInt32 = Index To (Length - 1)
+        For i As Int64 = Index To (Length - 1)
             ' Reducing modulo 65521 after every byte keeps A and B below 65521, so B + A can never
             ' overflow UInt32.
             A = (A + Buffer(i)) Mod 65521
@@ -189,7 +193,7 @@ Public Class XOR8
                             Index As UInt32, _
                             Length As UInt32) As Byte
         Dim HashValue As UInt64 = 0
-        For i As UInt32 = Index To (Length - 1)
+        For i As Int64 = Index To (Length - 1)
             HashValue = ((HashValue + Buffer(i)) Xor 255) And 255
         Next
         ' Masking each step keeps the lower 8 bits, so Convert.ToByte cannot overflow.

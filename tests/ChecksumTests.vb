@@ -14,6 +14,8 @@ Public Class ChecksumTests
         Assert.Equal(New Byte() {&H11, &HE6, &H3, &H98}, Adler.GetHashBytes)
         Adler.Clear()
         Assert.Equal(&H11E60398UI, Adler.TransformFinalBlock(Encoding.ASCII.GetBytes("Wikipedia")))
+        Adler.Clear()
+        Assert.Equal(New Byte() {0, 0, 0, 1}, Adler.Compute(New Byte() {}))
     End Sub
 
     <Fact>
@@ -30,6 +32,13 @@ Public Class ChecksumTests
         Assert.Equal(&H1105E90UI, New Checksum32().Compute(Many))
         ' Index and Length pick the bytes from Index up to Length - 1.
         Assert.Equal(CByte(&H2), New Checksum8().Compute(Data, 1, 2))
+        ' An empty buffer sums to 0.
+        Dim Empty As Byte() = {}
+        Assert.Equal(CByte(0), New Checksum8().Compute(Empty))
+        Assert.Equal(CUShort(0), New Checksum16().Compute(Empty))
+        Assert.Equal(0UI, New Checksum24().Compute(Empty))
+        Assert.Equal(0UI, New Checksum32().Compute(Empty))
+        Assert.Equal(0UL, New Checksum64().Compute(Empty))
     End Sub
 
 End Class

@@ -28,6 +28,17 @@ Public Class CipherTests
             Assert.NotEqual(Message, CType(Other.TransformFinalBlock(Sealed, Encryption.Mode.Decrypt), Byte()))
         Catch Ex As CryptographicException
         End Try
+
+        ' A key size, IV or key set after construction reaches the transforms: what Other seals
+        ' after each opens in a new object given the values it reports.
+        Dim RoundTrip As Action(Of Object) = Sub(Opener) Assert.Equal(Message, CType(Opener.TransformFinalBlock(Other.TransformFinalBlock(Message, Encryption.Mode.Encrypt), Encryption.Mode.Decrypt), Byte()))
+        Dim Same As Object = Make()
+        Other.KeySize = 128
+        RoundTrip(Activator.CreateInstance(Other.GetType(), Other.Key, Other.InitializationVector))
+        Other.InitializationVector = Same.InitializationVector
+        RoundTrip(Activator.CreateInstance(Other.GetType(), Other.Key, Same.InitializationVector))
+        Other.Key = Same.Key
+        RoundTrip(Make())
     End Sub
 
     <Fact>

@@ -34,6 +34,8 @@ Public Class CompressionTests
         Dim Zipper As New GZip
         Dim Zipped As Byte() = Zipper.TransformBlock(Data, 5, 14, Mode.Compress)
         Assert.Equal("keep this", Encoding.ASCII.GetString(Zipper.TransformBlock(Zipped, Mode.Decompress)))
+        Dim Packer As New Deflate
+        Assert.Equal("keep this", Encoding.ASCII.GetString(Packer.TransformBlock(Packer.TransformBlock(Data, 5, 14, Mode.Compress), Mode.Decompress)))
         Assert.Null(Zipper.TransformBlock(Nothing, 0, 0, Mode.Compress))
     End Sub
 

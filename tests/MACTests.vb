@@ -15,6 +15,8 @@ Public Class MACTests
         Assert.Equal(Want, CType(Mac.TransformFinalBlock(B), Byte()))
         Assert.Equal(Want, CType(Mac.GetHashBytes, Byte()))
         Assert.Equal(Want, CType(Mac.Compute(Whole), Byte()))
+        Mac.Compute(B)
+        Assert.Equal(Expected.ComputeHash(B), CType(Mac.GetHashBytes, Byte()))
         Mac.TransformBlock(B)
         Mac.Clear()
         Mac.TransformBlock(A, 0, 40)

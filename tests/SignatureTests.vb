@@ -9,6 +9,11 @@ Public Class SignatureTests
     Private Shared ReadOnly Other As Byte() = Encoding.ASCII.GetBytes("other text")
     Private Shared ReadOnly Digest As Byte() = SHA1.Create().ComputeHash(Data)
 
+    ' Hash with a byte on each side, for SignHash's Index and Length.
+    Private Shared Function Padded(Hash As Byte()) As Byte()
+        Return New Byte() {9}.Concat(Hash).Concat(New Byte() {9}).ToArray()
+    End Function
+
     <Fact>
     Public Sub DSASignsWithItsOwnKeyOrAGivenOne()
         Dim Generated As New PublicKeyCryptography.DSA()
@@ -17,7 +22,7 @@ Public Class SignatureTests
             Dim Signature As Byte() = Signer.SignData(Data)
             Assert.True(Signer.VerifyData(Data, Signature))
             Assert.False(Signer.VerifyData(Other, Signature))
-            Signature = Signer.SignHash(Digest, 0, Digest.Length)
+            Signature = Signer.SignHash(Padded(Digest), 1, Digest.Length)
             Assert.True(Signer.VerifyHash(Digest, Signature))
             Assert.True(Signer.ValidateSignature(Digest, Signature))
             Assert.True(Signer.ValidateSignature(Digest, Signer.GenerateSignature(Digest)))
@@ -38,7 +43,7 @@ Public Class SignatureTests
                 Dim Signature As Byte() = Signer.SignData(Data, Algorithm)
                 Assert.True(Signer.VerifyData(Data, Signature, Algorithm))
                 Assert.False(Signer.VerifyData(Other, Signature, Algorithm))
-                Signature = Signer.SignHash(Hash, 0, Hash.Length, Algorithm)
+                Signature = Signer.SignHash(Padded(Hash), 1, Hash.Length, Algorithm)
                 Assert.True(Signer.VerifyHash(Hash, Signature, Algorithm))
                 Assert.True(Signer.ValidateSignature(Hash, Signature, Algorithm))
                 Assert.True(Signer.ValidateSignature(Hash, Signer.GenerateSignature(Hash, Algorithm), Algorithm))

@@ -18,6 +18,13 @@ Public Class XORTests
         Assert.Equal(&HFFFFFFF0UI, New XOR32().Compute(Data))
         Assert.Equal(&HFFFFFFFFFFFFFF9DUL, New XOR64().Compute(Text))
         Assert.Equal(&HFFFFFFFFFFFFFFF0UL, New XOR64().Compute(Data))
+        ' An empty buffer leaves the value at 0.
+        Dim Empty As Byte() = {}
+        Assert.Equal(CByte(0), New XOR8().Compute(Empty))
+        Assert.Equal(CUShort(0), New XOR16().Compute(Empty))
+        Assert.Equal(0UI, New XOR24().Compute(Empty))
+        Assert.Equal(0UI, New XOR32().Compute(Empty))
+        Assert.Equal(0UL, New XOR64().Compute(Empty))
     End Sub
 
 End Class

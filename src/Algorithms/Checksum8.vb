@@ -23,7 +23,7 @@ Public Class Checksum8
         Dim ChecksumValue As ULong = 0 'Holds the computed hash.
 
         'Compute the hash value of the array of bytes using an 8-bit sum.
-        For I As UInteger = Index To Length - 1
+        For I As Long = Index To Length - 1
             'We want the lower value of 8-bits to show here.
             ChecksumValue = (ChecksumValue + Buffer(I)) And &HFF
         Next

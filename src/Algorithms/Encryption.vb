@@ -105,7 +105,8 @@ Public Class HMACSHA5
     Public Function Compute(ByVal Buffer As Byte(), ByVal Index As UInt32, ByVal Length As UInt32) As Byte()
         ' Returns the 64-byte MAC of Buffer from Index for Length bytes. An empty range still
         ' yields a full 64-byte result.
-        Return HMAC.ComputeHash(Buffer, Index, Length)
+        Hash = HMAC.ComputeHash(Buffer, Index, Length)
+        Return Hash
     End Function
     ''' <summary>
     '''Computes the HMAC for a given data starting from 0
@@ -127,7 +128,9 @@ Public Class HMACSHA5
     Public Sub Clear()
         ' A new HMAC built from the current key drops any state left by TransformBlock calls. An
         ' instance that never had a key set keeps its random key across Clear.
-        HMAC = New HMACSHA512(Key)
+        Using Old As IDisposable = HMAC
+            HMAC = New HMACSHA512(Key)
+        End Using
         ' ReDim allocates a new zeroed array, so arrays already returned by GetHashBytes keep
         ' their old contents.
         ReDim Hash(63)
@@ -136,6 +139,7 @@ Public Class HMACSHA5
     '''Disposes from memory of SHA512 HMAC
     ''' </summary>
     Public Sub Dispose()
+        HMAC.Dispose()
         GC.SuppressFinalize(Me)
     End Sub
 End Class
@@ -239,7 +243,8 @@ Public Class HMACRIPEMD160
     ''' </summary>
     Public Function Compute(ByVal Buffer As Byte(), ByVal Index As UInt32, ByVal Length As UInt32) As Byte()
         ' Returns the 20-byte MAC of Buffer from Index for Length bytes.
-        Return HMAC.ComputeHash(Buffer, Index, Length)
+        Hash = HMAC.ComputeHash(Buffer, Index, Length)
+        Return Hash
     End Function
     ''' <summary>
     '''Computes the HMAC for a given data starting from 0
@@ -259,7 +264,9 @@ Public Class HMACRIPEMD160
     Public Sub Clear()
         ' Rebuilding from the current key drops any partial transform state and keeps the same
         ' key.
-        HMAC = New System.Security.Cryptography.HMACRIPEMD160(Key)
+        Using Old As IDisposable = HMAC
+            HMAC = New System.Security.Cryptography.HMACRIPEMD160(Key)
+        End Using
         ' ReDim replaces the array, so arrays returned earlier by GetHashBytes keep their
         ' contents.
         ReDim Hash(19)
@@ -268,6 +275,7 @@ Public Class HMACRIPEMD160
     '''Disposes from memory of RIPEMD160 HMAC
     ''' </summary>
     Public Sub Dispose()
+        HMAC.Dispose()
         GC.SuppressFinalize(Me)
     End Sub
 End Class
@@ -289,10 +297,9 @@ Public Class AES
         ' InitializationVector before disposing if the data must be decrypted later.
         Provider.GenerateKey()
         Provider.GenerateIV()
-        ' Both transforms are built only here, from the key, IV and mode the provider holds at
-        ' this point (CBC with PKCS7 padding unless changed). The Key, InitializationVector,
-        ' KeySize and CipherMode setters below change the provider but do not rebuild these
-        ' transforms.
+        ' Both transforms are built here, from the key, IV and mode the provider holds at this
+        ' point (CBC with PKCS7 padding unless changed). The Key, InitializationVector, KeySize
+        ' and CipherMode setters below rebuild them from the provider's new values.
         Encryptor = Provider.CreateEncryptor(Provider.Key, Provider.IV)
         Decryptor = Provider.CreateDecryptor(Provider.Key, Provider.IV)
     End Sub
@@ -326,6 +333,8 @@ Public Class AES
         End Get
         Set(value As Byte())
             Provider.Key = value
+            Encryptor = Provider.CreateEncryptor(Provider.Key, Provider.IV)
+            Decryptor = Provider.CreateDecryptor(Provider.Key, Provider.IV)
         End Set
     End Property
     ''' <summary>
@@ -337,6 +346,8 @@ Public Class AES
         End Get
         Set(value As Byte())
             Provider.IV = value
+            Encryptor = Provider.CreateEncryptor(Provider.Key, Provider.IV)
+            Decryptor = Provider.CreateDecryptor(Provider.Key, Provider.IV)
         End Set
     End Property
     ''' <summary>
@@ -350,6 +361,8 @@ Public Class AES
             ' An invalid size throws CryptographicException. A new size discards the current key,
             ' so the Key getter afterwards returns a freshly generated key of that size.
             Provider.KeySize = value
+            Encryptor = Provider.CreateEncryptor(Provider.Key, Provider.IV)
+            Decryptor = Provider.CreateDecryptor(Provider.Key, Provider.IV)
         End Set
     End Property
     ''' <summary>
@@ -377,6 +390,8 @@ Public Class AES
         End Get
         Set(value As CipherMode)
             Provider.Mode = value
+            Encryptor = Provider.CreateEncryptor(Provider.Key, Provider.IV)
+            Decryptor = Provider.CreateDecryptor(Provider.Key, Provider.IV)
         End Set
     End Property
     ''' <summary>
@@ -485,8 +500,7 @@ Public Class TripleDES
         Provider = New TripleDESCryptoServiceProvider
         Provider.GenerateKey()
         Provider.GenerateIV()
-        ' The transforms are fixed at construction with the generated key and IV. Later changes
-        ' through the setters reach only the provider.
+        ' The transforms are built with the generated key and IV, and rebuilt by each setter.
         Encryptor = Provider.CreateEncryptor(Provider.Key, Provider.IV)
         Decryptor = Provider.CreateDecryptor(Provider.Key, Provider.IV)
     End Sub
@@ -517,6 +531,8 @@ Public Class TripleDES
         End Get
         Set(value As Byte())
             Provider.Key = value
+            Encryptor = Provider.CreateEncryptor(Provider.Key, Provider.IV)
+            Decryptor = Provider.CreateDecryptor(Provider.Key, Provider.IV)
         End Set
     End Property
     ''' <summary>
@@ -528,6 +544,8 @@ Public Class TripleDES
         End Get
         Set(value As Byte())
             Provider.IV = value
+            Encryptor = Provider.CreateEncryptor(Provider.Key, Provider.IV)
+            Decryptor = Provider.CreateDecryptor(Provider.Key, Provider.IV)
         End Set
     End Property
     ''' <summary>
@@ -541,6 +559,8 @@ Public Class TripleDES
             ' An invalid size throws CryptographicException, and a new size discards the current
             ' key.
             Provider.KeySize = value
+            Encryptor = Provider.CreateEncryptor(Provider.Key, Provider.IV)
+            Decryptor = Provider.CreateDecryptor(Provider.Key, Provider.IV)
         End Set
     End Property
     ''' <summary>
@@ -568,6 +588,8 @@ Public Class TripleDES
         End Get
         Set(value As CipherMode)
             Provider.Mode = value
+            Encryptor = Provider.CreateEncryptor(Provider.Key, Provider.IV)
+            Decryptor = Provider.CreateDecryptor(Provider.Key, Provider.IV)
         End Set
     End Property
     ''' <summary>
@@ -667,8 +689,8 @@ Public Class RijndaelManaged
         Provider = New System.Security.Cryptography.RijndaelManaged
         Provider.GenerateKey()
         Provider.GenerateIV()
-        ' The transforms are fixed at construction. Setting Key, InitializationVector, KeySize or
-        ' CipherMode afterwards changes only the provider.
+        ' Setting Key, InitializationVector, KeySize or CipherMode afterwards rebuilds the
+        ' transforms.
         Encryptor = Provider.CreateEncryptor(Provider.Key, Provider.IV)
         Decryptor = Provider.CreateDecryptor(Provider.Key, Provider.IV)
     End Sub
@@ -699,6 +721,8 @@ Public Class RijndaelManaged
         End Get
         Set(value As Byte())
             Provider.Key = value
+            Encryptor = Provider.CreateEncryptor(Provider.Key, Provider.IV)
+            Decryptor = Provider.CreateDecryptor(Provider.Key, Provider.IV)
         End Set
     End Property
     ''' <summary>
@@ -710,6 +734,8 @@ Public Class RijndaelManaged
         End Get
         Set(value As Byte())
             Provider.IV = value
+            Encryptor = Provider.CreateEncryptor(Provider.Key, Provider.IV)
+            Decryptor = Provider.CreateDecryptor(Provider.Key, Provider.IV)
         End Set
     End Property
     ''' <summary>
@@ -723,6 +749,8 @@ Public Class RijndaelManaged
             ' Changing the size discards the current key, so the Key getter then returns a new
             ' random key.
             Provider.KeySize = value
+            Encryptor = Provider.CreateEncryptor(Provider.Key, Provider.IV)
+            Decryptor = Provider.CreateDecryptor(Provider.Key, Provider.IV)
         End Set
     End Property
     ''' <summary>
@@ -750,6 +778,8 @@ Public Class RijndaelManaged
         End Get
         Set(value As CipherMode)
             Provider.Mode = value
+            Encryptor = Provider.CreateEncryptor(Provider.Key, Provider.IV)
+            Decryptor = Provider.CreateDecryptor(Provider.Key, Provider.IV)
         End Set
     End Property
     ''' <summary>

@@ -93,7 +93,8 @@ Public Class HMACMD5
     End Function
 
     Public Function Compute(Buffer As Byte(), Index As UInteger, Length As UInteger) As Byte()
-        Return HMAC.ComputeHash(Buffer, Index, Length)
+        Hash = HMAC.ComputeHash(Buffer, Index, Length)
+        Return Hash
     End Function
 
     Public Function Compute(Buffer As Byte(), Length As UInteger) As Byte()
@@ -110,11 +111,14 @@ Public Class HMACMD5
     ''' </summary>
     Public Sub Clear()
         'Reset the algorithm and the hash buffer.
-        HMAC = New System.Security.Cryptography.HMACMD5(Me.Key)
+        Using Old As IDisposable = HMAC
+            HMAC = New System.Security.Cryptography.HMACMD5(Me.Key)
+        End Using
         Hash = New Byte(15) {} '128-Bits
     End Sub
 
     Public Sub Dispose()
+        HMAC.Dispose()
         GC.SuppressFinalize(Me)
     End Sub
 #End Region

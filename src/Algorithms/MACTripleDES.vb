@@ -95,7 +95,8 @@ Public Class MACTripleDES
     End Function
 
     Public Function Compute(Buffer As Byte(), Index As UInteger, Length As UInteger) As Byte()
-        Return MAC.ComputeHash(Buffer, Index, Length)
+        Hash = MAC.ComputeHash(Buffer, Index, Length)
+        Return Hash
     End Function
 
     Public Function Compute(Buffer As Byte(), Length As UInteger) As Byte()

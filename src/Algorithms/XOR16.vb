@@ -18,7 +18,7 @@ Public Class XOR16
         Dim HashValue As ULong = 0 'Holds the computed hash.
 
         'Compute the hash value of the array of bytes using XOR 16-bits.
-        For I As UInteger = Index To Length - 1
+        For I As Long = Index To Length - 1
             'We want the lower value of 16-bits to show here.
             HashValue = ((HashValue + Buffer(I)) Xor UInt16.MaxValue) And UInt16.MaxValue
         Next

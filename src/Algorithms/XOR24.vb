@@ -25,7 +25,7 @@ Public Class XOR24
         Dim HashValue As ULong = 0 'Holds the computed hash.
 
         'Compute the hash value of the array of bytes using XOR 24-bits.
-        For I As UInteger = Index To Length - 1
+        For I As Long = Index To Length - 1
             'We want the lower value of 24-bits to show here.
             HashValue = ((HashValue + Buffer(I)) Xor MaxValue) And MaxValue
         Next

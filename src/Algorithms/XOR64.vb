@@ -18,7 +18,7 @@ Public Class XOR64
         Dim HashValue As ULong = 0 'Holds the computed hash.
 
         'Compute the hash value of the array of bytes using XOR 64-bits.
-        For I As UInteger = Index To Length - 1
+        For I As Long = Index To Length - 1
             'We want the lower value of 64-bits to show here.
             HashValue = CULng((HashValue + CDec(Buffer(I))) Mod (CDec(UInt64.MaxValue) + 1)) Xor UInt64.MaxValue
         Next

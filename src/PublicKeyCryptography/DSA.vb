@@ -130,8 +130,8 @@ Public Class DSA
                            ByVal Index As UInteger, _
                            ByVal Length As UInteger, _
                            Optional ByVal Algorithm As String = "SHA1") As Byte()
-    ' Hash must already be the digest made with Algorithm.
-    Return Me.Provider.SignHash(Hash, Algorithm)
+    ' Hash must already be the digest made with Algorithm. Length is a count from Index.
+    Return Me.Provider.SignHash(Hash.Skip(CInt(Index)).Take(CInt(Length)).ToArray(), Algorithm)
   End Function
 
   Public Function VerifyHash(ByVal Hash As Byte(), _
@@ -160,6 +160,7 @@ Public Class DSA
 #Region " IDisposable Interface "
 
   Public Sub Dispose()
+    Me.Provider.Dispose()
     GC.SuppressFinalize(Me)
   End Sub
 

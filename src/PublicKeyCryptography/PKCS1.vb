@@ -134,8 +134,8 @@ Public Class PKCS1
                            ByVal Index As UInteger, _
                            ByVal Length As UInteger, _
                            Optional ByVal Algorithm As String = "SHA1") As Byte()
-    ' Hash must already be the digest made with Algorithm.
-    Return Me.Provider.SignHash(Hash, CryptoConfig.MapNameToOID(Algorithm))
+    ' Hash must already be the digest made with Algorithm. Length is a count from Index.
+    Return Me.Provider.SignHash(Hash.Skip(CInt(Index)).Take(CInt(Length)).ToArray(), CryptoConfig.MapNameToOID(Algorithm))
   End Function
 
   Public Function VerifyHash(ByVal Hash As Byte(), _
@@ -165,6 +165,7 @@ Public Class PKCS1
 #Region " IDisposable Interface "
 
   Public Sub Dispose()
+    Me.Provider.Dispose()
     GC.SuppressFinalize(Me)
   End Sub
 
