@@ -71,7 +71,7 @@ Public Class Deflate
                                  ByVal Mode As Mode) As Byte()
     ' Buffer.Length is read here, before the main overload's Nothing check, so Buffer must not be
     ' Nothing.
-    Return Me.TransformBlock(Buffer, 0UI, CUInt(Buffer.Length), Mode)
+    Return Me.TransformBlock(Buffer, 0UI, Buffer.Length, Mode)
   End Function
 
   Public Sub Dispose()

@@ -22,27 +22,27 @@ Public Class DSA
   Public Sub New(Optional ByVal Algorithm As String = "SHA1")
     Me.Provider = New DSACryptoServiceProvider()
     ' The provider's own generated key signs until a key is set through Parameters or CspBlob.
-    Me.Formatter = New DSASignatureFormatter(CType(Me.Provider, AsymmetricAlgorithm))
+    Me.Formatter = New DSASignatureFormatter(Me.Provider)
     Me.Formatter.SetHashAlgorithm(Algorithm)
-    Me.Deformatter = New DSASignatureDeformatter(CType(Me.Provider, AsymmetricAlgorithm))
+    Me.Deformatter = New DSASignatureDeformatter(Me.Provider)
     Me.Deformatter.SetHashAlgorithm(Algorithm)
   End Sub
 
   Public Sub New(ByVal Parameters As DSAParameters, Optional ByVal Algorithm As String = "SHA1")
     Me.Provider = New DSACryptoServiceProvider()
     Me.Provider.ImportParameters(Parameters)
-    Me.Formatter = New DSASignatureFormatter(CType(Me.Provider, AsymmetricAlgorithm))
+    Me.Formatter = New DSASignatureFormatter(Me.Provider)
     Me.Formatter.SetHashAlgorithm(Algorithm)
-    Me.Deformatter = New DSASignatureDeformatter(CType(Me.Provider, AsymmetricAlgorithm))
+    Me.Deformatter = New DSASignatureDeformatter(Me.Provider)
     Me.Deformatter.SetHashAlgorithm(Algorithm)
   End Sub
 
   Public Sub New(ByVal CspBlob As Byte(), Optional ByVal Algorithm As String = "SHA1")
     Me.Provider = New DSACryptoServiceProvider()
     Me.Provider.ImportCspBlob(CspBlob)
-    Me.Formatter = New DSASignatureFormatter(CType(Me.Provider, AsymmetricAlgorithm))
+    Me.Formatter = New DSASignatureFormatter(Me.Provider)
     Me.Formatter.SetHashAlgorithm(Algorithm)
-    Me.Deformatter = New DSASignatureDeformatter(CType(Me.Provider, AsymmetricAlgorithm))
+    Me.Deformatter = New DSASignatureDeformatter(Me.Provider)
     Me.Deformatter.SetHashAlgorithm(Algorithm)
   End Sub
 
@@ -112,11 +112,11 @@ Public Class DSA
 
   Public Function SignData(ByVal Buffer As Byte(), _
                            ByVal Length As UInteger) As Byte()
-    Return Me.SignData(Buffer, New UInteger, Length)
+    Return Me.SignData(Buffer, 0, Length)
   End Function
 
   Public Function SignData(ByVal Buffer As Byte()) As Byte()
-    Return Me.SignData(Buffer, New UInteger, CType(Buffer.Length, UInteger))
+    Return Me.SignData(Buffer, 0, Buffer.Length)
   End Function
 
   Public Function VerifyData(ByVal Buffer As Byte(), _

@@ -22,27 +22,27 @@ Public Class PKCS1
   Public Sub New(Optional ByVal Algorithm As String = "SHA1")
     Me.Provider = New RSACryptoServiceProvider()
     ' The provider's own generated key signs until a key is set through Parameters or CspBlob.
-    Me.Formatter = New RSAPKCS1SignatureFormatter(CType(Me.Provider, AsymmetricAlgorithm))
+    Me.Formatter = New RSAPKCS1SignatureFormatter(Me.Provider)
     Me.Formatter.SetHashAlgorithm(Algorithm)
-    Me.Deformatter = New RSAPKCS1SignatureDeformatter(CType(Me.Provider, AsymmetricAlgorithm))
+    Me.Deformatter = New RSAPKCS1SignatureDeformatter(Me.Provider)
     Me.Deformatter.SetHashAlgorithm(Algorithm)
   End Sub
 
   Public Sub New(ByVal Parameters As RSAParameters, Optional ByVal Algorithm As String = "SHA1")
     Me.Provider = New RSACryptoServiceProvider()
     Me.Provider.ImportParameters(Parameters)
-    Me.Formatter = New RSAPKCS1SignatureFormatter(CType(Me.Provider, AsymmetricAlgorithm))
+    Me.Formatter = New RSAPKCS1SignatureFormatter(Me.Provider)
     Me.Formatter.SetHashAlgorithm(Algorithm)
-    Me.Deformatter = New RSAPKCS1SignatureDeformatter(CType(Me.Provider, AsymmetricAlgorithm))
+    Me.Deformatter = New RSAPKCS1SignatureDeformatter(Me.Provider)
     Me.Deformatter.SetHashAlgorithm(Algorithm)
   End Sub
 
   Public Sub New(ByVal CspBlob As Byte(), Optional ByVal Algorithm As String = "SHA1")
     Me.Provider = New RSACryptoServiceProvider()
     Me.Provider.ImportCspBlob(CspBlob)
-    Me.Formatter = New RSAPKCS1SignatureFormatter(CType(Me.Provider, AsymmetricAlgorithm))
+    Me.Formatter = New RSAPKCS1SignatureFormatter(Me.Provider)
     Me.Formatter.SetHashAlgorithm(Algorithm)
-    Me.Deformatter = New RSAPKCS1SignatureDeformatter(CType(Me.Provider, AsymmetricAlgorithm))
+    Me.Deformatter = New RSAPKCS1SignatureDeformatter(Me.Provider)
     Me.Deformatter.SetHashAlgorithm(Algorithm)
   End Sub
 
@@ -115,12 +115,12 @@ Public Class PKCS1
   Public Function SignData(ByVal Buffer As Byte(), _
                            ByVal Length As UInteger, _
                            Optional ByVal Algorithm As String = "SHA1") As Byte()
-    Return Me.SignData(Buffer, New UInteger, Length, Algorithm)
+    Return Me.SignData(Buffer, 0, Length, Algorithm)
   End Function
 
   Public Function SignData(ByVal Buffer As Byte(), _
                            Optional ByVal Algorithm As String = "SHA1") As Byte()
-    Return Me.SignData(Buffer, New UInteger, CType(Buffer.Length, UInteger), Algorithm)
+    Return Me.SignData(Buffer, 0, Buffer.Length, Algorithm)
   End Function
 
   Public Function VerifyData(ByVal Buffer As Byte(), _
