@@ -1,4 +1,3 @@
-Imports System.Math
 Public Class Dialogs
 
     ''' <summary>

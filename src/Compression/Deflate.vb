@@ -1,6 +1,5 @@
 Imports System.IO
 Imports S = System.IO.Compression
-Imports System.IO.Compression
 Namespace Compression
 
 Public Class Deflate
