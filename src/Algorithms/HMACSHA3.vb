@@ -45,7 +45,7 @@ Public Class HMACSHA3
         End Get
         Set(value As Byte())
             'When the secret key is set we check to see if it is within the size range.
-            If value Is Nothing OrElse value.Length < (MinimumKeySize) Then Throw New CryptographicException("Key must not be null and 48 bytes in length or greater")
+            If value Is Nothing OrElse value.Length < MinimumKeySize Then Throw New CryptographicException("Key must not be null and 48 bytes in length or greater")
 
             'We can now set the secret key.
             HMAC.Key = value
